@@ -8,6 +8,7 @@ Namespace ASP
 <System.Runtime.CompilerServices.CompilerGlobalScope>
 Partial Public Class passwords_shared_convertpermissionmodel2_aspx
     Inherits Global.passwords_shared_convertpermissionmodel2
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __fileDependencies As Object

@@ -1,0 +1,6 @@
+CREATE TABLE Folders (
+    FolderID INTEGER PRIMARY KEY,
+    ParentID INTEGER NOT NULL DEFAULT 0,
+    FolderName TEXT NOT NULL,
+    InheritPermissions INTEGER NOT NULL DEFAULT 0
+);
