@@ -50,10 +50,15 @@ Public Class PageTests
         Return Send(PagePath, form)
     End Function
 
-    Private Shared Function Query(ByVal sql As String) As Object
+    ''' <summary>Runs one statement with its values bound as @0, @1, ...; returns the first column of the first row.</summary>
+    Private Shared Function Query(ByVal sql As String, ParamArray values As Object()) As Object
         Using connection As New SqliteConnection("Data Source=" & Path.Combine(SiteFolder, "App_Data", "passwords.db"))
             connection.Open()
-            Return New SqliteCommand(sql, connection).ExecuteScalar()
+            Dim command As New SqliteCommand(sql, connection)
+            For index As Integer = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@" & index, values(index))
+            Next
+            Return command.ExecuteScalar()
         End Using
     End Function
 
@@ -62,13 +67,13 @@ Public Class PageTests
         Dim first As Integer = CInt(Query("SELECT IFNULL(MAX(FolderID), 0) + 1 FROM Folders"))
         For index As Integer = 0 To parentOffsets.Length - 1
             Dim parent As Integer = If(parentOffsets(index) < 0, 0, first + parentOffsets(index))
-            Query(String.Format("INSERT INTO Folders (FolderID, ParentID, FolderName) VALUES ({0}, {1}, 'Folder {0}')", first + index, parent))
+            Query("INSERT INTO Folders (FolderID, ParentID, FolderName) VALUES (@0, @1, @2)", first + index, parent, "Folder " & (first + index))
         Next
         Return first
     End Function
 
     Private Shared Function InheritsPermissions(ByVal folderID As Integer) As Boolean
-        Return CInt(Query("SELECT InheritPermissions FROM Folders WHERE FolderID = " & folderID)) = 1
+        Return CInt(Query("SELECT InheritPermissions FROM Folders WHERE FolderID = @0", folderID)) = 1
     End Function
 
     <Fact>
