@@ -27,9 +27,8 @@ Partial Class passwords_shared_convertpermissionmodel2
         ' The folder ID comes from session, not the query string; a missing value converts to 0.
         PasswordList.SetFolderToInheritPermissions(CInt(Session("PasswordListID")))
 
-        Dim javaScript As String = "SaveComplete();"
         ' Runs SaveComplete() in the browser after this postback; True adds the script tags.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", javaScript.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", "SaveComplete();", True)
 
     End Sub
 
