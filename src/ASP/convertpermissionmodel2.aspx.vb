@@ -52,8 +52,7 @@ Partial Public Class passwords_shared_convertpermissionmodel2_aspx
     End Function
 
     Private Function BuildTitle() As HtmlTitle
-        Dim title As New HtmlTitle()
-        Return title
+        Return New HtmlTitle()
     End Function
 
     Private Function BuildlitHead() As Literal
